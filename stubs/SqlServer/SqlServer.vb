@@ -14,7 +14,7 @@ Module SqlServer
                 If procedure.Success Then
                     Procedures(procedure.Groups(1).Value) = procedure
                 ElseIf batch.Trim() <> "" Then
-                    Run(batch, New List(Of Object)).Dispose()
+                    Execute(batch).Dispose()
                 End If
             Next
         Next
@@ -27,34 +27,28 @@ Module SqlServer
         Loop
     End Sub
 
-    Private Function Run(ByVal sql As String, ByVal values As List(Of Object)) As SqliteDataReader
-        Dim command As New SqliteCommand(sql, Db)
-        For i = 0 To values.Count - 1
-            command.Parameters.AddWithValue(CStr(values(i)(0)), values(i)(1))
-        Next
-        Return command.ExecuteReader()
-    End Function
-
     ' "exec NAME arg, ..." runs a loaded procedure with the arguments bound by position.
     Private Function Execute(ByVal sql As String) As SqliteDataReader
+        Dim command As New SqliteCommand(sql, Db)
         Dim exec = Regex.Match(sql, "^\s*exec(?:ute)?\s+(\w+)(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
-        If Not exec.Success Then Return Run(sql, New List(Of Object))
-        If Not Procedures.ContainsKey(exec.Groups(1).Value) Then Throw New InvalidOperationException("Could not find stored procedure '" & exec.Groups(1).Value & "'.")
-        Dim procedure = Procedures(exec.Groups(1).Value)
-        Dim parameters = Regex.Matches(procedure.Groups(2).Value, "(@\w+)\s+(\w+)")
-        Dim arguments = Regex.Matches(exec.Groups(2).Value, "'([^']*)'|[^,\s]+")
-        Dim values As New List(Of Object)
-        For i = 0 To Math.Min(parameters.Count, arguments.Count) - 1
-            Dim value As Object = arguments(i).Value
-            If arguments(i).Groups(1).Success Then
-                value = arguments(i).Groups(1).Value
-                If parameters(i).Groups(2).Value.ToLower() = "datetime" Then value = Date.ParseExact(value, "MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture).ToString("yyyy-MM-dd")
-            ElseIf Not Long.TryParse(value, value) Then
-                value = Double.Parse(value, Globalization.CultureInfo.InvariantCulture)
-            End If
-            values.Add({parameters(i).Groups(1).Value, value})
-        Next
-        Return Run(procedure.Groups(3).Value, values)
+        If exec.Success Then
+            If Not Procedures.ContainsKey(exec.Groups(1).Value) Then Throw New InvalidOperationException("Could not find stored procedure '" & exec.Groups(1).Value & "'.")
+            Dim procedure = Procedures(exec.Groups(1).Value)
+            command.CommandText = procedure.Groups(3).Value
+            Dim parameters = Regex.Matches(procedure.Groups(2).Value, "(@\w+)\s+(\w+)")
+            Dim arguments = Regex.Matches(exec.Groups(2).Value, "'([^']*)'|[^,\s]+")
+            For i = 0 To Math.Min(parameters.Count, arguments.Count) - 1
+                Dim value As Object = arguments(i).Groups(1).Value
+                Dim number As Long
+                If Not arguments(i).Groups(1).Success Then
+                    value = If(Long.TryParse(arguments(i).Value, number), number, Double.Parse(arguments(i).Value, Globalization.CultureInfo.InvariantCulture))
+                ElseIf parameters(i).Groups(2).Value.ToLower() = "datetime" Then
+                    value = Date.ParseExact(value, "MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture).ToString("yyyy-MM-dd")
+                End If
+                command.Parameters.AddWithValue(parameters(i).Groups(1).Value, value)
+            Next
+        End If
+        Return command.ExecuteReader()
     End Function
 
     Private Sub Serve(ByVal stream As NetworkStream)
@@ -76,11 +70,8 @@ Module SqlServer
                         reply.Write(New Byte() {0, 0, 26, 0, 6, 1, 0, 32, 0, 1, 2, 0, 33, 0, 1, 3, 0, 34, 0, 0, 4, 0, 34, 0, 1, &HFF,
                                                 14, 0, 0, 0, 0, 0, 2, 0, 0})
                     Case &H10 ' LOGIN7
-                        Dim name = Encoding.Unicode.GetBytes("SqlServer")
-                        reply.Write(CByte(&HAD))
-                        reply.Write(CShort(10 + name.Length))
-                        reply.Write(New Byte() {1, &H74, 0, 0, 4, CByte(name.Length \ 2)})
-                        reply.Write(name)
+                        reply.Write(New Byte() {&HAD, 28, 0, 1, &H74, 0, 0, 4, 9})
+                        reply.Write("SqlServer".ToCharArray())
                         reply.Write(New Byte() {14, 0, 0, 0})
                         WriteDone(reply, 0, 0)
                     Case &H1 ' SQL batch: ALL_HEADERS, then the text
@@ -88,17 +79,15 @@ Module SqlServer
                         Dim sql = Encoding.Unicode.GetString(data, BitConverter.ToInt32(data, 0), data.Length - BitConverter.ToInt32(data, 0))
                         Try
                             WriteResults(reply, sql)
-                        Catch ex As Exception
+                        Catch ex As Exception ' ERROR: number, state, class 16, message, no server or procedure name, line
                             reply.BaseStream.SetLength(0)
-                            Dim text = ex.Message
                             reply.Write(CByte(&HAA))
-                            reply.Write(CShort(4 + 1 + 1 + 2 + text.Length * 2 + 1 + 1 + 4))
+                            reply.Write(CShort(14 + ex.Message.Length * 2))
                             reply.Write(50000)
                             reply.Write(New Byte() {1, 16})
-                            reply.Write(CShort(text.Length))
-                            reply.Write(Encoding.Unicode.GetBytes(text))
-                            reply.Write(New Byte() {0, 0})
-                            reply.Write(0)
+                            reply.Write(CShort(ex.Message.Length))
+                            reply.Write(ex.Message.ToCharArray())
+                            reply.Write(New Byte() {0, 0, 0, 0, 0, 0})
                             WriteDone(reply, 2, 0)
                         End Try
                 End Select
@@ -117,11 +106,8 @@ Module SqlServer
             Using reader = Execute(sql)
                 Do
                     If reader.FieldCount = 0 Then Continue Do
-                    Dim names(reader.FieldCount - 1) As String
+                    Dim names = Enumerable.Range(0, reader.FieldCount).Select(AddressOf reader.GetName).ToArray()
                     Dim rows As New List(Of Object())
-                    For i = 0 To names.Length - 1
-                        names(i) = reader.GetName(i)
-                    Next
                     While reader.Read()
                         Dim row(names.Length - 1) As Object
                         reader.GetValues(row)
@@ -149,7 +135,7 @@ Module SqlServer
                     Case Else : reply.Write(New Byte() {&HE7, &H40, &H1F, 9, 4, &HD0, 0, &H34})
                 End Select
                 reply.Write(CByte(names(i).Length))
-                reply.Write(Encoding.Unicode.GetBytes(names(i)))
+                reply.Write(names(i).ToCharArray())
             Next
             For Each row In rows
                 reply.Write(CByte(&HD1))
@@ -165,7 +151,7 @@ Module SqlServer
                     Else
                         Dim text = If(TypeOf row(i) Is Date, CDate(row(i)).ToString("yyyy-MM-dd"), Convert.ToString(row(i), Globalization.CultureInfo.InvariantCulture))
                         reply.Write(CShort(text.Length * 2))
-                        reply.Write(Encoding.Unicode.GetBytes(text))
+                        reply.Write(text.ToCharArray())
                     End If
                 Next
             Next
