@@ -16,7 +16,7 @@ Module StandIn
         listener.Stop()
         server = Process.Start(New ProcessStartInfo("mono", "SqlServer.exe " & port & " schema.sql data.sql") With {.UseShellExecute = False, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
         Dim running = server
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() If Not running.HasExited Then running.Kill()
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() If Not running.HasExited Then running.Kill()
         For attempt = 1 To 100
             Try
                 Using client As New Net.Sockets.TcpClient("127.0.0.1", port)
