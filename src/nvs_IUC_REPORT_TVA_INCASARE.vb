@@ -268,24 +268,29 @@ Partial Public Class nvs_IUC_REPORT_TVA_INCASARE
             Dim nComm As New SqlDataAdapter("exec CONTA_RAPORT_TVA_INCASARE " & m_IdAuthor & " , '" & Format(dtpDela.Value, "MM\/dd\/yyyy") & "' , '" & Format(dtpPanaLa.Value, "MM\/dd\/yyyy") & "' ," & m_TipJurnal.ToString & "," & cboPartener.Value, strConnect)
             Dim dsDateRep As New DataSet
             Dim dsTemp As New DataSet
-            Dim myFirstConnection As New SqlConnection(strConnect)
-            myFirstConnection.Open()
-            nComm.Fill(dsDateRep)
-            ' The procedure must return at least two result sets: the first feeds report table 0
-            ' and the second feeds table 1. Fewer sets throw, and the error ends in the message
-            ' box below.
-            rpt.Database.Tables(0).SetDataSource(dsDateRep.Tables(0))
-            rpt.Database.Tables(1).SetDataSource(dsDateRep.Tables(1))
-            ' The header text is filled before the report is given to the viewer, so the first
-            ' render already shows it.
-            FILL_HEADER_REPORT()
-            CrystalReportViewer1.ReportSource = rpt
-            CrystalReportViewer1.Zoom(1)
-            rpt.Refresh()
-            myFirstConnection.Close()
-            myFirstConnection.Dispose()
+            Using myFirstConnection As New SqlConnection(strConnect)
+                myFirstConnection.Open()
+                nComm.Fill(dsDateRep)
+                ' The procedure must return at least two result sets: the first feeds report table 0
+                ' and the second feeds table 1. Fewer sets throw, and the error ends in the message
+                ' box below.
+                rpt.Database.Tables(0).SetDataSource(dsDateRep.Tables(0))
+                rpt.Database.Tables(1).SetDataSource(dsDateRep.Tables(1))
+                ' The header text is filled before the report is given to the viewer, so the first
+                ' render already shows it.
+                FILL_HEADER_REPORT()
+                ' The report shown until now is closed once the new one replaces it.
+                If CrystalReportViewer1.ReportSource IsNot Nothing Then CrystalReportViewer1.ReportSource.Close() : CrystalReportViewer1.ReportSource.Dispose()
+                CrystalReportViewer1.ReportSource = rpt
+                CrystalReportViewer1.Zoom(1)
+                rpt.Refresh()
+                myFirstConnection.Close()
+                myFirstConnection.Dispose()
+            End Using
 
         Catch ex As Exception
+            ' A report that never reached the viewer is closed too.
+            If rpt IsNot CrystalReportViewer1.ReportSource Then rpt.Close() : rpt.Dispose()
             MsgBox(ex.Message)
         End Try
     End Sub

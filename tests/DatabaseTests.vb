@@ -50,9 +50,12 @@ Public Class DatabaseTests
                                  "Printat :" & Format(Date.Today, "dd.MMM.yyyy"), "Utilizator : raportor",
                                  "Numar|Data|Nume|CodFiscal|Baza|TVA|Total", "F1|2024-03-01|Alfa SRL|RO111|100|19|119",
                                  "Numar|Data|Suma|TVAExigibil", "F3|2024-03-05|119|19", "F1|2024-03-10|59.5|9.5"), ShowReport(control))
+        Dim shown As Object = CType(Find(control, "CrystalReportViewer1"), Object).ReportSource
         control.TipJurnal = 2
         Dim purchases = "REGISTRUL JURNAL PENTRU CUMPARARI IN REGIM TVA LA INCASARE"
         Assert.StartsWith(String.Join(vbCrLf, purchases, purchases, "Denumire furnizor"), ShowReport(control))
+        ' The report it replaced is closed.
+        Assert.Null(shown.Database.Tables(0).Data)
     End Sub
 
     <Fact>
@@ -76,5 +79,18 @@ Public Class DatabaseTests
         Assert.Contains(shown, Function(text) text IsNot Nothing AndAlso text.Contains("error"))
         control.ConnectionString = StandIn.ConnectionString
         Assert.Contains("Utilizator : raportor", ShowReport(control))
+        ' A run that fails after connecting leaves no connection open: two are all a run needs.
+        Dim connection = ConnectionTo(Start(server))
+        control = Hosted(connection & ";Max Pool Size=2")
+        Using database As New SqlConnection(connection)
+            database.Open()
+            Call New SqlCommand("ALTER TABLE ap_Incasari RENAME TO ap_Plati", database).ExecuteNonQuery()
+            closer.Start()
+            Assert.Equal("", ShowReport(control))
+            Call New SqlCommand("ALTER TABLE ap_Plati RENAME TO ap_Incasari", database).ExecuteNonQuery()
+            Assert.Contains("Utilizator : raportor", ShowReport(control))
+            closer.Stop()
+        End Using
+        server.Kill()
     End Sub
 End Class

@@ -59,6 +59,8 @@ Namespace CrystalDecisions.CrystalReports.Engine
     End Class
 
     Public Class ReportClass
+        Inherits System.ComponentModel.Component
+
         Public ReadOnly Property Database As New Database
         Public ReadOnly Property ReportDefinition As New ReportDefinition
 
@@ -82,6 +84,13 @@ Namespace CrystalDecisions.CrystalReports.Engine
 
         ' The data given stays; nothing is reloaded.
         Public Sub Refresh()
+        End Sub
+
+        ' Releases the data given to the report's tables.
+        Public Sub Close()
+            For Each table In Database.Tables
+                table.Data = Nothing
+            Next
         End Sub
     End Class
 End Namespace
