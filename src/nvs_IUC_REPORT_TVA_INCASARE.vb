@@ -267,7 +267,6 @@ Partial Public Class nvs_IUC_REPORT_TVA_INCASARE
             ' '03/01/2024' , '03/31/2024' ,1,0".
             Dim nComm As New SqlDataAdapter("exec CONTA_RAPORT_TVA_INCASARE " & m_IdAuthor & " , '" & Format(dtpDela.Value, "MM\/dd\/yyyy") & "' , '" & Format(dtpPanaLa.Value, "MM\/dd\/yyyy") & "' ," & m_TipJurnal.ToString & "," & cboPartener.Value, strConnect)
             Dim dsDateRep As New DataSet
-            Dim dsTemp As New DataSet
             Using myFirstConnection As New SqlConnection(strConnect)
                 myFirstConnection.Open()
                 nComm.Fill(dsDateRep)
@@ -301,8 +300,6 @@ Partial Public Class nvs_IUC_REPORT_TVA_INCASARE
         ' in Section13 that throws leaves myWord as Nothing, so the Section9 fallback is tried
         ' next.
         On Error Resume Next
-
-        Dim intField As Long = 0
 
         myWord = Nothing
         myWord = rpt.Section13.ReportObjects("Text2")
