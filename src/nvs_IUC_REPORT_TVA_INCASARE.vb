@@ -265,11 +265,11 @@ Partial Public Class nvs_IUC_REPORT_TVA_INCASARE
             ' current culture's date separator is. Argument order is author, start date, end date,
             ' journal type, partner id, for example "exec CONTA_RAPORT_TVA_INCASARE 5 ,
             ' '03/01/2024' , '03/31/2024' ,1,0".
-            Dim nComm As New SqlDataAdapter("exec CONTA_RAPORT_TVA_INCASARE " & m_IdAuthor & " , '" & Format(dtpDela.Value, "MM\/dd\/yyyy") & "' , '" & Format(dtpPanaLa.Value, "MM\/dd\/yyyy") & "' ," & m_TipJurnal.ToString & "," & cboPartener.Value, strConnect)
+            Dim daDateRep As New SqlDataAdapter("exec CONTA_RAPORT_TVA_INCASARE " & m_IdAuthor & " , '" & Format(dtpDela.Value, "MM\/dd\/yyyy") & "' , '" & Format(dtpPanaLa.Value, "MM\/dd\/yyyy") & "' ," & m_TipJurnal.ToString & "," & cboPartener.Value, strConnect)
             Dim dsDateRep As New DataSet
             Using myFirstConnection As New SqlConnection(strConnect)
                 myFirstConnection.Open()
-                nComm.Fill(dsDateRep)
+                daDateRep.Fill(dsDateRep)
                 ' The procedure must return at least two result sets: the first feeds report table 0
                 ' and the second feeds table 1. Fewer sets throw, and the error ends in the message
                 ' box below.
@@ -341,15 +341,15 @@ Partial Public Class nvs_IUC_REPORT_TVA_INCASARE
         myWord.Text = IIf(m_TipJurnal = 1, "REGISTRUL JURNAL PENTRU VANZARI IN REGIM TVA LA INCASARE", "REGISTRUL JURNAL PENTRU CUMPARARI IN REGIM TVA LA INCASARE")
         myWord.ObjectFormat.HorizontalAlignment = CrystalDecisions.Shared.Alignment.LeftAlign
 
-        Dim delimter As String() = {";"}
+        Dim delimiter As String() = {";"}
         myWord = Nothing
         myWord = rpt.Section13.ReportObjects("txtUtilizator")
         If myWord Is Nothing Then myWord = rpt.Section9.ReportObjects("txtUtilizator")
         ' The user name is the first ";" segment of the connection string with "UID=" removed.
         ' "UID=report;PWD=x" gives "report". If the string does not start with UID, the whole
         ' first segment is shown instead.
-        Dim ss As String() = strConnect.Split(delimter, StringSplitOptions.None)
-        myWord.Text = "Utilizator : " & Replace(ss(0), "UID=", "")
+        Dim connectParts As String() = strConnect.Split(delimiter, StringSplitOptions.None)
+        myWord.Text = "Utilizator : " & Replace(connectParts(0), "UID=", "")
         myWord.ObjectFormat.HorizontalAlignment = CrystalDecisions.Shared.Alignment.HorizontalCenterAlign
     End Sub
 
